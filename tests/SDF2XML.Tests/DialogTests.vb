@@ -21,9 +21,11 @@ Public Class DialogTests
     Sub BrowsePutsTheChosenSdfInTheField()
         Dim sdf = SampleCopy()
         Dim form = OpenDialog()
+        Dim dialog = CType(form.GetType().GetProperty("dlgOpenSDF", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(form), OpenFileDialog)
+        ' Mono's dialog refuses a typed path when its remembered folder (or ~/Desktop) is missing.
+        dialog.InitialDirectory = Path.GetDirectoryName(sdf)
         AnswerModal(sdf)
         CType(form.Controls("cmdSelectSDF"), Button).PerformClick()
-        Dim dialog = CType(form.GetType().GetProperty("dlgOpenSDF", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(form), OpenFileDialog)
         Assert.Equal("HEC-RAS GIS Export Files (*.sdf)|*.sdf", dialog.Filter)
         Assert.Equal(sdf, form.Controls("txtSDF").Text)
         form.Close()
