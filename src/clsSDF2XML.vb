@@ -1279,13 +1279,15 @@ Public Class clsSDF2XML
         Return sLine
     End Function
     ''' <summary>
-    ''' Returns the next non-blank line, trimmed; at the end of the stream it can return an empty
-    ''' string. LineNumber grows by one per call, so the line shown in error messages counts reads
-    ''' and leaves out skipped blank lines.
+    ''' Returns the next non-blank line, trimmed, or an empty string when only blank lines are
+    ''' left. Called with nothing left to read, it raises EndOfStreamException, so a section that
+    ''' lacks its END marker stops instead of waiting for it. LineNumber grows by one per call, so
+    ''' the line shown in error messages counts reads and leaves out skipped blank lines.
     ''' </summary>
     Private Function ReadNextLine() As String
         Dim sLine As String
         LineNumber = LineNumber + 1
+        If fileRead.EndOfStream Then Throw New IO.EndOfStreamException()
         Try
             sLine = Trim(fileRead.ReadLine())
             ' Stops at the end of the stream, so trailing blank lines yield an empty string.

@@ -145,4 +145,11 @@ Public Class ConversionTests
         Assert.DoesNotContain("old output", xml)
         Assert.Equal({"4"}, XDocument.Parse(xml).<RAS2GIS>.<StreamNetwork>.<EndPoint>.Select(Function(p) p.@ID))
     End Sub
+
+    <Fact>
+    Sub StopsWhenASectionLacksItsEndMarker()
+        Dim conversion = Task.Run(Function() ConvertText("BEGIN STREAM NETWORK:" & vbLf & "ENDPOINT: 1, 2, 3, 4" & vbLf))
+        Assert.True(conversion.Wait(30000))
+        Assert.DoesNotContain("</RAS2GIS>", conversion.Result)
+    End Sub
 End Class
