@@ -295,7 +295,7 @@ Public Class clsSDF2XML
             ' Needs PROFILENAMES to have filled an ID, alias and name for each of the _nProfiles
             ' entries.
             For n = 0 To _nProfiles - 1
-                fileWrite.WriteLine(s2 + s2 + s2 + "<Profile ID=" + Chr(34) + _ProfileIDs(n) + Chr(34) + " Alias=" + Chr(34) + _ProfileAlias(n) + Chr(34) + " Description=" + Chr(34) + _ProfileNames(n) + Chr(34) + "/>")
+                fileWrite.WriteLine(s2 + s2 + s2 + "<Profile ID=" + Chr(34) + _ProfileIDs(n) + Chr(34) + " Alias=" + Chr(34) + Security.SecurityElement.Escape(_ProfileAlias(n)) + Chr(34) + " Description=" + Chr(34) + Security.SecurityElement.Escape(_ProfileNames(n)) + Chr(34) + "/>")
             Next
             fileWrite.WriteLine(s2 + s2 + "</Profiles>")
 

@@ -54,23 +54,23 @@ Public Class ConversionTests
 
     <Fact>
     Sub HeaderSplitsLayerPathsAndNamesProfiles()
-        ' Profile descriptions keep their &, so this output is read as text.
         Dim xml = ConvertText(
             "BEGIN HEADER:" & vbLf &
             "DTM: C:\g&is\dem/tin1" & vbLf &
             "STREAM LAYER: /data/&net/streams" & vbLf &
             "CROSS-SECTION LAYER: xs" & vbLf &
             "BEGIN SPATIAL EXTENT:" & vbLf & "XMIN: 1" & vbLf & "YMAX: 4" & vbLf & "END SPATIAL EXTENT:" & vbLf &
-            "NUMBER OF PROFILES: 3" & vbLf & "PROFILE NAMES:" & vbLf &
-            "PF 1 & Max" & vbLf & "_A very long profile name_" & vbLf & "123456789012345 x" & vbLf &
+            "NUMBER OF PROFILES: 4" & vbLf & "PROFILE NAMES:" & vbLf &
+            "PF 1 & Max" & vbLf & "_A very long profile name_" & vbLf & "123456789012345 x" & vbLf & "<100 yr>" & vbLf &
             "END HEADER:")
         Assert.Contains("Layer=""dem/tin1"" Workspace=""C:\gis""/>", xml)
         Assert.Contains("<StreamLayer Layer=""streams"" Workspace=""/data/net""/>", xml)
         Assert.Contains("<CrossSectionLayer Layer="""" Workspace=""""/>", xml)
         Assert.Contains("<SpatialExtent XMin=""1"" YMax=""4""/>", xml)
-        Assert.Contains("<Profile ID=""P001"" Alias=""PF_1___Max"" Description=""PF 1 & Max""/>", xml)
+        Assert.Contains("<Profile ID=""P001"" Alias=""PF_1___Max"" Description=""PF 1 &amp; Max""/>", xml)
         Assert.Contains("<Profile ID=""P002"" Alias=""A_very_long_pro""", xml)
         Assert.Contains("<Profile ID=""P003"" Alias=""123456789012345""", xml)
+        Assert.Contains("<Profile ID=""P004"" Alias=""&lt;100_yr&gt;"" Description=""&lt;100 yr&gt;""/>", xml)
     End Sub
 
     <Fact>
