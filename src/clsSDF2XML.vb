@@ -426,8 +426,8 @@ Public Class clsSDF2XML
 
         ' The Reach element opened before parsing is always closed here, even after a parse error.
         Try
-            fileWrite.WriteLine(s2 + s2 + s2 + "<StreamID>" + sStreamID + "</StreamID>")
-            fileWrite.WriteLine(s2 + s2 + s2 + "<ReachID>" + sReachID + "</ReachID>")
+            fileWrite.WriteLine(s2 + s2 + s2 + "<StreamID>" + Security.SecurityElement.Escape(sStreamID) + "</StreamID>")
+            fileWrite.WriteLine(s2 + s2 + s2 + "<ReachID>" + Security.SecurityElement.Escape(sReachID) + "</ReachID>")
             fileWrite.WriteLine(s2 + s2 + s2 + "<FromPoint>" + sFromPoint + "</FromPoint>")
             fileWrite.WriteLine(s2 + s2 + s2 + "<ToPoint>" + sToPoint + "</ToPoint>")
             fileWrite.WriteLine(s2 + s2 + s2 + "<CenterLine>")
@@ -794,8 +794,8 @@ Public Class clsSDF2XML
         ' at least one value was read, with one values element per header profile; a profile with
         ' no matching values gets an empty element.
         Try
-            fileWrite.WriteLine(s2 + s2 + s2 + "<StreamID>" + sStream + "</StreamID>")
-            fileWrite.WriteLine(s2 + s2 + s2 + "<ReachID>" + sReach + "</ReachID>")
+            fileWrite.WriteLine(s2 + s2 + s2 + "<StreamID>" + Security.SecurityElement.Escape(sStream) + "</StreamID>")
+            fileWrite.WriteLine(s2 + s2 + s2 + "<ReachID>" + Security.SecurityElement.Escape(sReach) + "</ReachID>")
             fileWrite.WriteLine(s2 + s2 + s2 + "<Interp>" + sInterp + "</Interp>")
             fileWrite.WriteLine(s2 + s2 + s2 + "<Station>" + sStation + "</Station>")
             fileWrite.WriteLine(s2 + s2 + s2 + "<NodeName>" + sNodeName + "</NodeName>")

@@ -77,10 +77,11 @@ Public Class ConversionTests
     Sub EachReachKeepsItsOwnCenterLine()
         Dim reaches = XDocument.Parse(ConvertText(
             "BEGIN STREAM NETWORK:" & vbLf &
-            "REACH:" & vbLf & "REACH ID: A1" & vbLf & "CENTERLINE:" & vbLf & "1, 2, 3, 100" & vbLf & "4, 5, 6, 0" & vbLf & "END:" & vbLf &
+            "REACH:" & vbLf & "STREAM ID: Big & Little" & vbLf & "REACH ID: A1" & vbLf & "CENTERLINE:" & vbLf & "1, 2, 3, 100" & vbLf & "4, 5, 6, 0" & vbLf & "END:" & vbLf &
             "REACH:" & vbLf & "REACH ID: B1" & vbLf & "CENTERLINE:" & vbLf & "7, 8, 9, 50" & vbLf & "END:" & vbLf &
             "END STREAM NETWORK:")).<RAS2GIS>.<StreamNetwork>.<Reach>
         Assert.Equal({"A1", "B1"}, reaches.<ReachID>.Select(Function(r) r.Value))
+        Assert.Equal("Big & Little", reaches(0).<StreamID>.Value)
         Assert.Equal({"1", "4"}, reaches(0).<CenterLine>.<Part>.<Point>.Select(Function(p) p.@X))
         Assert.Equal({"50"}, reaches(1).<CenterLine>.<Part>.<Point>.Select(Function(p) p.@Station))
     End Sub
@@ -89,13 +90,14 @@ Public Class ConversionTests
     Sub CrossSectionDefaultsAndResultsByProfile()
         Dim sections = XDocument.Parse(ConvertText(TwoProfiles &
             "BEGIN CROSS-SECTIONS:" & vbLf &
-            "CROSS-SECTION:" & vbLf & "STATION: 10 *" & vbLf & "WATER ELEVATION: 1, 2" & vbLf &
+            "CROSS-SECTION:" & vbLf & "REACH ID: Upper & Lower" & vbLf & "STATION: 10 *" & vbLf & "WATER ELEVATION: 1, 2" & vbLf &
             "PROFILE ID: PF 2" & vbLf & "VELOCITIES:" & vbLf & "0.5, 9" & vbLf &
             "PROFILE ID: Other" & vbLf & "VELOCITIES:" & vbLf & "0.5, 8" & vbLf &
             "PROFILE ID: PF 1" & vbLf & "VELOCITIES:" & vbLf & "0.1, 1" & vbLf & "0.9, 2" & vbLf &
             "END:" & vbLf &
             "CROSS-SECTION:" & vbLf & "STATION: 20" & vbLf & "REACH LENGTHS: 5, 6, 7" & vbLf & "WATER ELEVATION: 3, 4" & vbLf & "END:" & vbLf &
             "END CROSS-SECTIONS:")).<RAS2GIS>.<CrossSections>.<CrossSection>
+        Assert.Equal("Upper & Lower", sections(0).<ReachID>.Value)
         Assert.Equal("Y", sections(0).<Interp>.Value)
         Assert.Equal("10", sections(0).<Station>.Value.Trim())
         Assert.Empty(sections(0).<ReachLengths>)
