@@ -48,7 +48,7 @@ Public Class clsSDF2XML
     ''' </summary>
     Public Sub ConvertSDF2XML(Optional ByVal Silent As Integer = 0)
 
-        Dim ans As Integer
+        Dim ans As MsgBoxResult
         'Read the SDF file.
         If Not IO.File.Exists(_SDF) Then
             If (Silent = 0) Or (Silent = 1) Then
@@ -58,13 +58,12 @@ Public Class clsSDF2XML
         End If
         'Verify output file
         If IO.File.Exists(_XML) Then
-            ans = 1
+            ans = MsgBoxResult.Ok
             If (Silent = 0) Or (Silent = 1) Then
                 ans = MsgBox("The file " + _XML.ToString + " exists!" + vbCrLf + "It is going to be replaced!", MsgBoxStyle.OkCancel)
             End If
-            ' 2 is the Cancel result of the OK/Cancel box; with no prompt ans stays 1 and the file
-            ' is replaced.
-            If ans = 2 Then Exit Sub
+            ' With no prompt ans stays Ok and the file is replaced.
+            If ans = MsgBoxResult.Cancel Then Exit Sub
         End If
         'Open the SDF for reading.
         Try
