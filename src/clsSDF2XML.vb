@@ -140,7 +140,7 @@ Public Class clsSDF2XML
         'Inside Header
         Dim gRAS_DTM_Type As String = ""
         Dim gDWork As String = ""
-        Dim gDType As String = ""
+        Dim gDName As String = ""
         Dim gSWork As String = ""
         Dim gSNet As String = ""
         Dim gXWork As String = ""
@@ -153,7 +153,7 @@ Public Class clsSDF2XML
         Dim gRAS_NumReaches, gRAS_NumXSs As Long
         Dim ExtentStr As String = ""
 
-        Dim nIEa As Integer
+        Dim nPos As Integer
         Dim sLine, Ln1, Ln2 As String
         Dim n As Integer
         Dim nL As Integer
@@ -167,9 +167,9 @@ Public Class clsSDF2XML
                 ' so "DTM: C:\gis\tin1" gives key DTM and value "C:\gis\tin1". A line without a
                 ' colon matches no case.
                 If InStr(sLine, ":") > 0 Then
-                    nIEa = InStr(sLine, ":")
-                    Ln1 = Trim(Left(sLine, nIEa - 1))
-                    Ln2 = Trim(Right(sLine, Len(sLine) - nIEa))
+                    nPos = InStr(sLine, ":")
+                    Ln1 = Trim(Left(sLine, nPos - 1))
+                    Ln2 = Trim(Right(sLine, Len(sLine) - nPos))
                 Else
                     Ln1 = ""
                     Ln2 = ""
@@ -187,10 +187,10 @@ Public Class clsSDF2XML
                         If nL >= 1 Then
                             gDWork = Left(Ln2, nL - 1)
                             gDWork = Replace(Left(Ln2, nL - 1), "&", "")
-                            gDType = Right(Ln2, Len(Ln2) - nL)
+                            gDName = Right(Ln2, Len(Ln2) - nL)
                         Else
                             gDWork = ""
-                            gDType = ""
+                            gDName = ""
                         End If
                     Case "STREAMLAYER"
                         nL = InStrRev(Ln2, "\")
@@ -285,7 +285,7 @@ Public Class clsSDF2XML
 
         ' Write errors are rethrown after the message so the main loop stops the conversion.
         Try
-            fileWrite.WriteLine(s2 + s2 + "<DTM Type= " + Chr(34) + gRAS_DTM_Type + Chr(34) + " Layer=" + Chr(34) + gDType + Chr(34) + " Workspace=" + Chr(34) + gDWork + Chr(34) + "/>")
+            fileWrite.WriteLine(s2 + s2 + "<DTM Type= " + Chr(34) + gRAS_DTM_Type + Chr(34) + " Layer=" + Chr(34) + gDName + Chr(34) + " Workspace=" + Chr(34) + gDWork + Chr(34) + "/>")
             fileWrite.WriteLine(s2 + s2 + "<StreamLayer Layer=" + Chr(34) + gSNet + Chr(34) + " Workspace=" + Chr(34) + gSWork + Chr(34) + "/>")
             fileWrite.WriteLine(s2 + s2 + "<CrossSectionLayer Layer=" + Chr(34) + gXName + Chr(34) + " Workspace=" + Chr(34) + gXWork + Chr(34) + "/>")
             If ExtentStr <> "" Then fileWrite.WriteLine(ExtentStr)
@@ -367,7 +367,7 @@ Public Class clsSDF2XML
         Dim sline As String
         Dim n As Integer
         Dim sStreamID, sReachID, sFromPoint, sToPoint As String
-        Dim sCL As String = ""
+        Dim ln2 As String = ""
         sStreamID = ""
         sReachID = ""
         sFromPoint = ""
@@ -388,18 +388,18 @@ Public Class clsSDF2XML
                 If InStr(sline, ":") > 0 Then
                     nPos = InStr(sline, ":")
                     ln1 = Trim(Left(sline, nPos - 1))
-                    sCL = Trim(Right(sline, Len(sline) - nPos))
+                    ln2 = Trim(Right(sline, Len(sline) - nPos))
                 End If
 
                 Select Case UCase(LineStripAll(ln1))
                     Case "STREAMID"
-                        sStreamID = sCL
+                        sStreamID = ln2
                     Case "REACHID"
-                        sReachID = sCL
+                        sReachID = ln2
                     Case "FROMPOINT"
-                        sFromPoint = sCL
+                        sFromPoint = ln2
                     Case "TOPOINT"
-                        sToPoint = sCL
+                        sToPoint = ln2
                     Case "CENTERLINE"
                         ' Only lines without a colon are points, so the CENTERLINE: line itself is
                         ' skipped. Each point line needs X, Y, Z and station separated by commas.
@@ -475,7 +475,7 @@ Public Class clsSDF2XML
         Dim ln1 As String = ""
         Dim ln2 As String = ""
         Dim nPos, n, ic As Integer
-        Dim sSingle As String
+        Dim sPF As String
         Dim Done As Boolean
         Dim ARRY(), ARRYZ(), aWS(), LArr() As String
         'Variables for each XS Attributes
@@ -559,7 +559,7 @@ Public Class clsSDF2XML
         ReDim ARRY(1)
         ReDim ARRYZ(2)
         ReDim aWS(3)
-        sSingle = ""
+        sPF = ""
         Done = False
 
         fileWrite.WriteLine(s2 + s2 + "<CrossSection>")
@@ -712,7 +712,7 @@ Public Class clsSDF2XML
                             ' PROFILEID line. At output that text is compared with the header
                             ' profile names, not the P-numbered IDs, so values whose tag matches
                             ' no name are not written.
-                            If UCase(LineStripAll(ln1)) = "PROFILEID" Then sSingle = ln2
+                            If UCase(LineStripAll(ln1)) = "PROFILEID" Then sPF = ln2
                             Select Case UCase(LineStripAll(ln1))
 
                                 Case "VELOCITIES"
@@ -726,7 +726,7 @@ Public Class clsSDF2XML
                                         ReDim Preserve VelPF(nVel - 1)
                                         ReDim Preserve VelAlongF(nVel - 1)
                                         ReDim Preserve VelValue(nVel - 1)
-                                        VelPF(nVel - 1) = sSingle
+                                        VelPF(nVel - 1) = sPF
                                         VelAlongF(nVel - 1) = ARRY(0)
                                         VelValue(nVel - 1) = ARRY(1)
 
@@ -739,7 +739,7 @@ Public Class clsSDF2XML
                                         ReDim Preserve IcePF(nIce - 1)
                                         ReDim Preserve IceAlongF(nIce - 1)
                                         ReDim Preserve IceValue(nIce - 1)
-                                        IcePF(nIce - 1) = sSingle
+                                        IcePF(nIce - 1) = sPF
                                         IceAlongF(nIce - 1) = ARRY(0)
                                         IceValue(nIce - 1) = ARRY(1)
 
@@ -752,7 +752,7 @@ Public Class clsSDF2XML
                                         ReDim Preserve ShearPF(nSh - 1)
                                         ReDim Preserve ShearAlongF(nSh - 1)
                                         ReDim Preserve ShearValue(nSh - 1)
-                                        ShearPF(nSh - 1) = sSingle
+                                        ShearPF(nSh - 1) = sPF
                                         ShearAlongF(nSh - 1) = ARRY(0)
                                         ShearValue(nSh - 1) = ARRY(1)
 
@@ -764,7 +764,7 @@ Public Class clsSDF2XML
                                         ReDim Preserve PowerPF(nSP - 1)
                                         ReDim Preserve PowerAlongF(nSP - 1)
                                         ReDim Preserve PowerValue(nSP - 1)
-                                        PowerPF(nSP - 1) = sSingle
+                                        PowerPF(nSP - 1) = sPF
                                         PowerAlongF(nSP - 1) = ARRY(0)
                                         PowerValue(nSP - 1) = ARRY(1)
                                     End If

@@ -70,12 +70,12 @@ Public Class frmSDF2XML
         If System.IO.File.Exists(txtSDF.Text) Then
             ' The output path is filled only while the input file exists; otherwise it is cleared.
             txtXML.Text = System.IO.Path.ChangeExtension(txtSDF.Text, "xml")
-            Dim sString As String
+            Dim sFileName As String
             ' InStrRev returns 0 when there is no backslash, so the whole text is used.
-            sString = Mid$(txtSDF.Text, InStrRev(txtSDF.Text, "\") + 1)
-            tt.SetToolTip(txtSDF, "SDF: " & sString)
-            sString = Mid$(txtXML.Text, InStrRev(txtXML.Text, "\") + 1)
-            tt.SetToolTip(txtXML, "XML: " & sString)
+            sFileName = Mid$(txtSDF.Text, InStrRev(txtSDF.Text, "\") + 1)
+            tt.SetToolTip(txtSDF, "SDF: " & sFileName)
+            sFileName = Mid$(txtXML.Text, InStrRev(txtXML.Text, "\") + 1)
+            tt.SetToolTip(txtXML, "XML: " & sFileName)
         Else
             txtXML.Text = ""
             tt.SetToolTip(txtSDF, "")
