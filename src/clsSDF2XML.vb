@@ -185,7 +185,6 @@ Public Class clsSDF2XML
                         nL = InStrRev(Ln2, "\")
                         If nL = 0 Then nL = InStrRev(Ln2, "/")
                         If nL >= 1 Then
-                            gDWork = Left(Ln2, nL - 1)
                             gDWork = Replace(Left(Ln2, nL - 1), "&", "")
                             gDName = Right(Ln2, Len(Ln2) - nL)
                         Else
@@ -196,7 +195,6 @@ Public Class clsSDF2XML
                         nL = InStrRev(Ln2, "\")
                         If nL = 0 Then nL = InStrRev(Ln2, "/")
                         If nL >= 1 Then
-                            gSWork = Left(Ln2, nL - 1)
                             gSWork = Replace(Left(Ln2, nL - 1), "&", "")
                             gSNet = Right(Ln2, Len(Ln2) - nL)
                         Else
@@ -207,7 +205,6 @@ Public Class clsSDF2XML
                         nL = InStrRev(Ln2, "\")
                         If nL = 0 Then nL = InStrRev(Ln2, "/")
                         If nL >= 1 Then
-                            gXWork = Left(Ln2, nL - 1)
                             gXWork = Replace(Left(Ln2, nL - 1), "&", "")
                             gXName = Right(Ln2, Len(Ln2) - nL)
                         Else
@@ -1257,7 +1254,6 @@ Public Class clsSDF2XML
         sLine = Replace(sLine, "^", "")
         sLine = Replace(sLine, "&", "")
         sLine = Replace(sLine, "*", "")
-        sLine = Replace(sLine, ".", "")
         sLine = Replace(sLine, Chr(34), "")
         Return sLine
     End Function
