@@ -60,7 +60,7 @@ Public Class clsSDF2XML
         If IO.File.Exists(_XML) Then
             ans = MsgBoxResult.Ok
             If (Silent = 0) Or (Silent = 1) Then
-                ans = MsgBox("The file " + _XML.ToString + " exists!" + vbCrLf + "It is going to be replaced!", MsgBoxStyle.OkCancel)
+                ans = MsgBox("The file " + _XML + " exists!" + vbCrLf + "It is going to be replaced!", MsgBoxStyle.OkCancel)
             End If
             ' With no prompt ans stays Ok and the file is replaced.
             If ans = MsgBoxResult.Cancel Then Exit Sub
@@ -130,7 +130,7 @@ Public Class clsSDF2XML
             End If
         Catch convEx As Exception
             If Silent = 0 Then
-                MsgBox("Error during file conversion." + vbCrLf + convEx.Message.ToString, MsgBoxStyle.Exclamation)
+                MsgBox("Error during file conversion." + vbCrLf + convEx.Message, MsgBoxStyle.Exclamation)
             End If
             fileWrite.Close()
             fileRead.Close()
@@ -277,7 +277,7 @@ Public Class clsSDF2XML
                 sLine = ReadNextLine()
             Loop
         Catch hdrExcp As Exception
-            MsgBox("Error processing HEADER information." + vbCrLf + "Last line read, Line: " + LineNumber.ToString + vbCrLf + hdrExcp.Message.ToString(), MsgBoxStyle.Exclamation)
+            MsgBox("Error processing HEADER information." + vbCrLf + "Last line read, Line: " + LineNumber.ToString + vbCrLf + hdrExcp.Message, MsgBoxStyle.Exclamation)
         End Try
 
         ' Write errors are rethrown after the message so the main loop stops the conversion.
@@ -305,7 +305,7 @@ Public Class clsSDF2XML
             fileWrite.WriteLine(s2 + s2 + "<VerticalDatum>" + gRAS_VERTDATUM + "</VerticalDatum>")
             fileWrite.WriteLine(s2 + "</Header>")
         Catch EX As Exception
-            MsgBox("Error writing HEADER information." + vbCrLf + EX.Message.ToString(), MsgBoxStyle.Exclamation)
+            MsgBox("Error writing HEADER information." + vbCrLf + EX.Message, MsgBoxStyle.Exclamation)
             Throw
         End Try
     End Sub
@@ -417,7 +417,7 @@ Public Class clsSDF2XML
                 sline = ReadNextLine()
             Loop
         Catch ReachException As Exception
-            MsgBox("Error processing REACH information." + vbCrLf + "Last line read, Line: " + LineNumber.ToString + vbCrLf + ReachException.Message.ToString(), MsgBoxStyle.Exclamation)
+            MsgBox("Error processing REACH information." + vbCrLf + "Last line read, Line: " + LineNumber.ToString + vbCrLf + ReachException.Message, MsgBoxStyle.Exclamation)
         End Try
 
         ' The Reach element opened before parsing is always closed here, even after a parse error.
@@ -435,7 +435,7 @@ Public Class clsSDF2XML
             fileWrite.WriteLine(s2 + s2 + s2 + "</CenterLine>")
             fileWrite.WriteLine(s2 + s2 + "</Reach>")
         Catch EX As Exception
-            MsgBox("Error writing REACH information." + vbCrLf + EX.Message.ToString(), MsgBoxStyle.Exclamation)
+            MsgBox("Error writing REACH information." + vbCrLf + EX.Message, MsgBoxStyle.Exclamation)
             Throw
         End Try
     End Sub
@@ -783,7 +783,7 @@ Public Class clsSDF2XML
             Loop
         Catch xsError As Exception
             MsgBox("Error processing CROSS SECTION information." + vbCrLf + "Last line read, Line: " + _
-            LineNumber.ToString + vbCrLf + xsError.Message.ToString(), MsgBoxStyle.Exclamation)
+            LineNumber.ToString + vbCrLf + xsError.Message, MsgBoxStyle.Exclamation)
         End Try
 
         ' The output order is fixed whatever the input order. Result groups are written only when
@@ -936,7 +936,7 @@ Public Class clsSDF2XML
 
             fileWrite.WriteLine(s2 + s2 + "</CrossSection>")
         Catch EX As Exception
-            MsgBox("Error writing CROSS SECTION information." + vbCrLf + EX.Message.ToString(), MsgBoxStyle.Exclamation)
+            MsgBox("Error writing CROSS SECTION information." + vbCrLf + EX.Message, MsgBoxStyle.Exclamation)
             Throw
         End Try
 
@@ -1000,7 +1000,7 @@ Public Class clsSDF2XML
                 sLine = ReadNextLine()
             Loop
         Catch boundEx As Exception
-            MsgBox("Error processing BOUNDS information." + vbCrLf + "Last line read, Line: " + LineNumber.ToString + vbCrLf + boundEx.Message.ToString(), MsgBoxStyle.Exclamation)
+            MsgBox("Error processing BOUNDS information." + vbCrLf + "Last line read, Line: " + LineNumber.ToString + vbCrLf + boundEx.Message, MsgBoxStyle.Exclamation)
         End Try
 
 
@@ -1044,7 +1044,7 @@ Public Class clsSDF2XML
             End If
 
         Catch EX As Exception
-            MsgBox("Error writing BOUNDS information." + vbCrLf + EX.Message.ToString(), MsgBoxStyle.Exclamation)
+            MsgBox("Error writing BOUNDS information." + vbCrLf + EX.Message, MsgBoxStyle.Exclamation)
             Throw
         End Try
     End Sub
@@ -1135,7 +1135,7 @@ Public Class clsSDF2XML
                 sLineIn = ReadNextLine()
             Loop
         Catch saExcp As Exception
-            MsgBox("Error processing STORAGE AREA information." + vbCrLf + "Last line read, Line: " + LineNumber.ToString() + vbCrLf + saExcp.Message.ToString(), MsgBoxStyle.Exclamation)
+            MsgBox("Error processing STORAGE AREA information." + vbCrLf + "Last line read, Line: " + LineNumber.ToString() + vbCrLf + saExcp.Message, MsgBoxStyle.Exclamation)
         End Try
 
         Try
@@ -1174,7 +1174,7 @@ Public Class clsSDF2XML
 
             fileWrite.WriteLine(s2 + s2 + "</StorageArea>")
         Catch EX As Exception
-            MsgBox("Error writing STORAGE AREA information." + vbCrLf + EX.Message.ToString(), MsgBoxStyle.Exclamation)
+            MsgBox("Error writing STORAGE AREA information." + vbCrLf + EX.Message, MsgBoxStyle.Exclamation)
             Throw
         End Try
     End Sub

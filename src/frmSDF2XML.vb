@@ -22,7 +22,7 @@ Public Class frmSDF2XML
             For nLoop = 0 To sCommandLine.Count - 1
                 Select Case nLoop
                     Case 0 'SDF file
-                        clsConvert.SetSDF = (sCommandLine(0))
+                        clsConvert.SetSDF = sCommandLine(0)
                         ' The default output sits beside the input with an .xml extension, e.g.
                         ' C:\a\RAS.sdf gives C:\a\RAS.xml.
                         clsConvert.SetXML = System.IO.Path.ChangeExtension(sCommandLine(0), "xml")
